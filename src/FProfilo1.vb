@@ -65,7 +65,7 @@ Public Class FProfilo1
             If TypeOf c Is ComboBox Then
                 Lstbox = c
                 ' The channel number is the last two characters of the control's name, e.g.
-                ' "FunIn07" gives "07", Val gives 7, and the list drives Profilo.Ingressi(7);
+                ' "FunIn07" gives "07", Val gives 7, and the list drives Profilo.FunzioneInput(7);
                 ' renaming a combo box breaks this link.
                 Indice = Val(Microsoft.VisualBasic.Right(Lstbox.Name, 2))
 
@@ -86,34 +86,34 @@ Public Class FProfilo1
                 ' Separate If tests rather than ElseIf, but the enum values are distinct, so at
                 ' most one matches; a stored value matching none leaves SelectedIndex at -1 after
                 ' the clear, showing an empty box.
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_NC Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_NC Then
                     Lstbox.SelectedIndex = 0
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_START Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_START Then
                     Lstbox.SelectedIndex = 1
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_STARTSTOP Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_STARTSTOP Then
                     Lstbox.SelectedIndex = 2
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_RUN Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_RUN Then
                     Lstbox.SelectedIndex = 3
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_RESET Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_RESET Then
                     Lstbox.SelectedIndex = 4
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_TDC Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_TDC Then
                     Lstbox.SelectedIndex = 5
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_ENABLE Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_ENABLE Then
                     Lstbox.SelectedIndex = 6
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_FUNGO Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_FUNGO Then
                     Lstbox.SelectedIndex = 7
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_NO_ARIA Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_NO_ARIA Then
                     Lstbox.SelectedIndex = 8
                 End If
-                If Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_BARRIERA Then
+                If Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_BARRIERA Then
                     Lstbox.SelectedIndex = 9
                 End If
             End If
@@ -224,34 +224,34 @@ Public Class FProfilo1
                 ' list still at -1 (a stored value that had no entry) matches nothing, so that
                 ' channel's stored function is left unchanged.
                 If Lstbox.SelectedIndex = 0 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_NC
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_NC
                 End If
                 If Lstbox.SelectedIndex = 1 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_START
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_START
                 End If
                 If Lstbox.SelectedIndex = 2 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_STARTSTOP
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_STARTSTOP
                 End If
                 If Lstbox.SelectedIndex = 3 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_RUN
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_RUN
                 End If
                 If Lstbox.SelectedIndex = 4 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_RESET
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_RESET
                 End If
                 If Lstbox.SelectedIndex = 5 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_TDC
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_TDC
                 End If
                 If Lstbox.SelectedIndex = 6 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_ENABLE
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_ENABLE
                 End If
                 If Lstbox.SelectedIndex = 7 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_FUNGO
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_FUNGO
                 End If
                 If Lstbox.SelectedIndex = 8 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_NO_ARIA
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_NO_ARIA
                 End If
                 If Lstbox.SelectedIndex = 9 Then
-                    Profilo.Ingressi(Indice) = CP4profilo.InputType.IN_BARRIERA
+                    Profilo.FunzioneInput(Indice) = CP4profilo.InputType.IN_BARRIERA
                 End If
 
             End If
