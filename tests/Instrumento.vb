@@ -62,5 +62,6 @@ Public Class Instrumento
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Socat.HasExited Then Socat.Kill()
         Socat.WaitForExit()
+        File.Delete(Porta)
     End Sub
 End Class
