@@ -36,10 +36,8 @@ Public Class FirmwareTests
         Return Nome
     End Function
 
-    Private Shared Sub Reset(Porta As String)
-        Dim CP4 As New CCheckPoint4
-        Assert.True(CP4.ApriComunicazione(Porta))
-        Assert.True(CP4.LeggiConfigurazione())
+    Private Shared Sub Reset(Strumento As Instrumento)
+        Dim CP4 As CCheckPoint4 = Strumento.Collega()
         CP4.ResetCPU(34, 167)
         CP4.ChiudiComunicazione()
     End Sub
@@ -53,7 +51,7 @@ Public Class FirmwareTests
         Next
         Righe.AddRange({"2112:85:99", "2114:12:55"})
         Using Strumento As New Instrumento("/dev/ttyUSB97", "--boot 0x8E")
-            Reset(Strumento.Porta)
+            Reset(Strumento)
             Assert.True(Strumento.Attendi("reset into boot mode"))
             Assert.True(Updater.UpdateFirmware(Strumento.Porta, FileFirmware("1E", Righe.ToArray())))
             Assert.Empty(Errori)
@@ -74,7 +72,7 @@ Public Class FirmwareTests
             Assert.Equal(ErrCode.ERRNOANSW, Assert.Single(Errori))
 
             Errori.Clear()
-            Reset(Strumento.Porta)
+            Reset(Strumento)
             Assert.False(Updater.UpdateFirmware(Strumento.Porta, Nome))
             Assert.Equal(ErrCode.WRONGFILE, Assert.Single(Errori))
             Assert.Equal("end False", Eventi.Last())

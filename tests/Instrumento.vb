@@ -39,6 +39,17 @@ Public Class Instrumento
         Loop
     End Sub
 
+    ''' <summary>
+    ''' A CCheckPoint4 with this port open and the configuration read, as FMain starts every
+    ''' instrument job.
+    ''' </summary>
+    Public Function Collega() As CCheckPoint4
+        Dim CP4 As New CCheckPoint4
+        Assert.True(CP4.ApriComunicazione(Porta))
+        Assert.True(CP4.LeggiConfigurazione())
+        Return CP4
+    End Function
+
     Public ReadOnly Property Righe As List(Of String)
         Get
             SyncLock _righe

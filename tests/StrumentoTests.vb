@@ -12,11 +12,9 @@ Public Class StrumentoTests
         Profilo.FunzioneInput(3) = InputType.IN_RESET
         Profilo.FunzioneOutput(5) = OutputType.OUT_BEEPER
         Using Strumento As New Instrumento("/dev/ttyUSB92", "--level 4 --inputs 8 --outputs 8")
-            Dim CP4 As New CCheckPoint4
+            Dim CP4 As CCheckPoint4 = Strumento.Collega()
             Dim Fine As Boolean? = Nothing
             AddHandler CP4.EndTransfer, Sub(Eseguito) Fine = Eseguito
-            Assert.True(CP4.ApriComunicazione(Strumento.Porta))
-            Assert.True(CP4.LeggiConfigurazione())
             Assert.Equal(4, CP4.Estensioni)
             Assert.True(Profilo.Invia(CP4))
             CP4.ChiudiComunicazione()
@@ -39,9 +37,7 @@ Public Class StrumentoTests
     <Fact>
     Public Sub InputsAndOutputsUseTheLayoutOfTheLevel()
         Using Strumento As New Instrumento("/dev/ttyUSB93", "--level 2")
-            Dim CP4 As New CCheckPoint4
-            Assert.True(CP4.ApriComunicazione(Strumento.Porta))
-            Assert.True(CP4.LeggiConfigurazione())
+            Dim CP4 As CCheckPoint4 = Strumento.Collega()
             Assert.True(CP4.SetupInput(3, InputType.IN_RESET, 5))
             Assert.True(CP4.SetupOutput(1, OutputType.OUT_RED, 2))
             CP4.ChiudiComunicazione()
@@ -50,9 +46,7 @@ Public Class StrumentoTests
                          Strumento.Righe.GetRange(1, 3))
         End Using
         Using Strumento As New Instrumento("/dev/ttyUSB94", "--level 1")
-            Dim CP4 As New CCheckPoint4
-            Assert.True(CP4.ApriComunicazione(Strumento.Porta))
-            Assert.True(CP4.LeggiConfigurazione())
+            Dim CP4 As CCheckPoint4 = Strumento.Collega()
             Assert.Equal(4, CInt(CP4.OutputCount))
             Assert.True(CP4.SetupInput(3, InputType.IN_RESET, 5))
             Assert.True(CP4.SetupOutput(1, OutputType.OUT_RED, 2))
@@ -70,9 +64,7 @@ Public Class StrumentoTests
     <Fact>
     Public Sub SetPasswordNeedsTheRightOldPassword()
         Using Strumento As New Instrumento("/dev/ttyUSB95", "--user 1234 --config 9724")
-            Dim CP4 As New CCheckPoint4
-            Assert.True(CP4.ApriComunicazione(Strumento.Porta))
-            Assert.True(CP4.LeggiConfigurazione())
+            Dim CP4 As CCheckPoint4 = Strumento.Collega()
             Assert.True(CP4.TestPassword(1, 1234))
             Assert.True(CP4.WritePassword(1, 4321))
             Assert.True(CP4.WriteConfigurazione())
