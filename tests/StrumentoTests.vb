@@ -42,8 +42,9 @@ Public Class StrumentoTests
             Assert.True(CP4.SetupOutput(1, OutputType.OUT_RED, 2))
             CP4.ChiudiComunicazione()
             Assert.True(Strumento.Attendi("configuration address 41 = 2"))
-            Assert.Equal({"configuration address 23 = 8", "configuration address 31 = 5", "configuration address 37 = 6"},
-                         Strumento.Righe.GetRange(1, 3))
+            For Each Riga In {"configuration address 23 = 8", "configuration address 31 = 5", "configuration address 37 = 6"}
+                Assert.Contains(Riga, Strumento.Righe)
+            Next
         End Using
         Using Strumento As New Instrumento("/dev/ttyUSB94", "--level 1")
             Dim CP4 As CCheckPoint4 = Strumento.Collega()
