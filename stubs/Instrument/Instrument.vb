@@ -143,7 +143,7 @@ Module Instrument
                 End If
                 Rispondi(1)
             Case &H6
-                TestoMenu(Parametro(1), Parametro)
+                TestoMenu(Parametro)
             Case &H7
                 Scrivi("end of setup")
                 Rispondi(1)
@@ -170,8 +170,8 @@ Module Instrument
     ''' Command 6, the text memory: 2 enters write mode, 1 reads the status, 3 starts the text,
     ''' 4 stores one byte, 5 flushes a block, 6 with A5 55 AA 00 closes.
     ''' </summary>
-    Private Sub TestoMenu(Sotto As Integer, Parametro As Func(Of Integer, Integer))
-        Select Case Sotto
+    Private Sub TestoMenu(Parametro As Func(Of Integer, Integer))
+        Select Case Parametro(1)
             Case 1
                 Rispondi(StatoTesto)
                 Return
