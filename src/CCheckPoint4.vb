@@ -300,7 +300,7 @@ Public Class CCheckPoint4
                     End If
                 Next
 
-                Ris = RiceviByte(Dato)
+                If (Ris) Then Ris = RiceviByte(Dato)
                 If (Ris) Then
                     CheckSum = CheckSum And &HFF
                     If (CheckSum = 0) Then CheckSum = &H1
@@ -733,6 +733,7 @@ Public Class CCheckPoint4
 
                     End If
                     RaiseEvent UpdateTransfer(I, Annulla)
+                    If (Annulla) Then Ris = False
                     Wait(1000)
 
                     If (Ris) Then Ris = WaitMenuText()

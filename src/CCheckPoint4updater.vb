@@ -252,176 +252,182 @@ Public Class CCheckPoint4updater
         Dim StartBanco As ULong = 0
         Dim Annulla As Boolean = False
         ' Fixed file number 1, so two calls must never overlap; FileClose at the end frees it for
-        ' the next pass.
+        ' the next pass, also when a line fails to parse.
         FileOpen(1, NomeFile, OpenMode.Input)
-        Riga = LineInput(1)
-        If Versione = &H81S Then
-            'CPK169
-            DimBanco = 64
-            DimPagina = 32
-            DimBuffer = 32
-            Ok = (Riga = "11")
-        ElseIf Versione = &H8ES Then
-            'CPK30 reader
-            DimBanco = 64
-            DimPagina = 8
-            DimBuffer = 8
-            Ok = (Riga = "1E")
-        ElseIf Versione = &H90S Then
-            'PowerConsole G4
-            DimBanco = 64
-            DimPagina = 32
-            DimBuffer = 32
-            Ok = (Riga = "2A")
-        ElseIf Versione = &H94S Then
-            'New Smartmeter
-            DimBanco = 64
-            DimPagina = 8
-            DimBuffer = 8
-            Ok = (Riga = "2E")
-        Else
-            Ok = False
-        End If
-        ' An unknown version also lands here, so a device this code does not list reports
-        ' WRONGFILE rather than ERRNOCOMPAT.
-        If Not Ok Then RaiseEvent Errore(ErrCode.WRONGFILE)
-        If Ok Then
-            ' The first pass clears the 2048 bank up front but never writes it; the second pass
-            ' writes it and skips this step.
-            If Not UltimoBanco Then
-                Ok = EraseBanco(2048, DimBanco, DimBuffer)
+        Try
+            Riga = LineInput(1)
+            If Versione = &H81S Then
+                'CPK169
+                DimBanco = 64
+                DimPagina = 32
+                DimBuffer = 32
+                Ok = (Riga = "11")
+            ElseIf Versione = &H8ES Then
+                'CPK30 reader
+                DimBanco = 64
+                DimPagina = 8
+                DimBuffer = 8
+                Ok = (Riga = "1E")
+            ElseIf Versione = &H90S Then
+                'PowerConsole G4
+                DimBanco = 64
+                DimPagina = 32
+                DimBuffer = 32
+                Ok = (Riga = "2A")
+            ElseIf Versione = &H94S Then
+                'New Smartmeter
+                DimBanco = 64
+                DimPagina = 8
+                DimBuffer = 8
+                Ok = (Riga = "2E")
+            Else
+                Ok = False
             End If
-        End If
-        If Ok Then
-            Do
-                'LINEARE PER INSEGUIMENTO
-                If EOF(1) Then
-                    ' At end of file with a bank part-written, the loop pads with &HFF words at
-                    ' the next addresses until Pagina returns to 0 at the bank end.
-                    If Pagina = 0 Then
-                        Exit Do
-                    End If
-                    Indirizzo += 2
-                    Pos1 = -1
-                Else
-                    Riga = LineInput(1)
-                    Riga = Decodifica(Riga)
-                    Pos1 = InStr(1, Riga, ":")
-                    ' Val reads the address up to the first colon; a line with no colon gives Pos1
-                    ' = 0 and a negative Mid length.
-                    Indirizzo = Val(Mid$(Riga, 1, Pos1 - 1))
-                    Esci = (Indirizzo >= 2048 + DimBanco)
-                    ' In the second pass the test flips, so progress counts lines below 2112,
-                    ' which includes lines below 2048 that are never written.
-                    If UltimoBanco Then Esci = Not Esci
-                    If Esci Then
-                        ' The extra 2 counts the line end, so the running total tracks FileLen
-                        ' and, divided by 100, meets the StartTransfer size.
-                        ByteTrasferiti += (Len(Riga) + 2S)
-                        'giusto ma troppi passaggi
-                        RaiseEvent UpdateTransfer(CInt(ByteTrasferiti / 100.0), Annulla)
-                        If Annulla Then
-                            Ok = False
+            ' An unknown version also lands here, so a device this code does not list reports
+            ' WRONGFILE rather than ERRNOCOMPAT.
+            If Not Ok Then RaiseEvent Errore(ErrCode.WRONGFILE)
+            If Ok Then
+                ' The first pass clears the 2048 bank up front but never writes it; the second pass
+                ' writes it and skips this step.
+                If Not UltimoBanco Then
+                    Ok = EraseBanco(2048, DimBanco, DimBuffer)
+                End If
+            End If
+            If Ok Then
+                Do
+                    'LINEARE PER INSEGUIMENTO
+                    If EOF(1) Then
+                        ' At end of file with a bank part-written, the loop pads with &HFF words at
+                        ' the next addresses until Pagina returns to 0 at the bank end. The next
+                        ' address follows the last word written in the block at IndiceBanco, not the
+                        ' last line read, which the second pass may have skipped.
+                        If Pagina = 0 Then
                             Exit Do
                         End If
-                    End If
+                        Indirizzo = IndiceBanco + ((Pagina - 1) And (DimPagina / 2 - 1)) * 2 + 2
+                        Pos1 = -1
+                        Esci = True
+                    Else
+                        Riga = LineInput(1)
+                        Riga = Decodifica(Riga)
+                        Pos1 = InStr(1, Riga, ":")
+                        ' Val reads the address up to the first colon; a line with no colon, such
+                        ' as a blank one, reads as address 0, which neither pass writes.
+                        Indirizzo = Val(Mid$(Riga, 1, Math.Max(Pos1 - 1, 0)))
+                        Esci = (Indirizzo >= 2048 + DimBanco)
+                        ' In the second pass the test flips, so progress counts lines below 2112,
+                        ' which includes lines below 2048 that are never written.
+                        If UltimoBanco Then Esci = Not Esci
+                        If Esci Then
+                            ' The extra 2 counts the line end, so the running total tracks FileLen
+                            ' and, divided by 100, meets the StartTransfer size.
+                            ByteTrasferiti += (Len(Riga) + 2S)
+                            'giusto ma troppi passaggi
+                            RaiseEvent UpdateTransfer(CInt(ByteTrasferiti / 100.0), Annulla)
+                            If Annulla Then
+                                Ok = False
+                                Exit Do
+                            End If
+                        End If
 
-                    If UltimoBanco Then
-                        ' Only the 2048-2111 bank is written in this pass.
-                        Esci = ((Indirizzo < 2048 + DimBanco) And (Indirizzo >= 2048))
-                    Else
-                        If StartBanco > 0 Then
-                            If Indirizzo >= StartBanco Then Esci = False
+                        If UltimoBanco Then
+                            ' Only the 2048-2111 bank is written in this pass.
+                            Esci = ((Indirizzo < 2048 + DimBanco) And (Indirizzo >= 2048))
+                        Else
+                            If StartBanco > 0 Then
+                                If Indirizzo >= StartBanco Then Esci = False
+                            End If
                         End If
                     End If
-                End If
-                If Esci Then
-                    ' The start of each checksum block fixes its base address and clears the
-                    ' running sum.
-                    If (Pagina And (DimPagina / 2 - 1)) = 0 Then
-                        IndiceBanco = Indirizzo
-                        CodControl = 0
-                    End If
-                    ' Pagina 0 marks a new bank, so the bank is checked and cleared at this
-                    ' address before its first word.
-                    If Pagina = 0 Then
-                        If Ok Then Ok = EraseBanco(Indirizzo, DimBanco, DimBuffer)
-                    End If
-                    'fare controllo su indirizzo indice con riga
-                    If Not Indirizzo = IndiceBanco + Pagina * 2 Then
-                        Ok = Ok
-                    End If
-                    ' Each burst opens with byte &H10 and its start address. With DimBuffer 8,
-                    ' words 0-3 go in one burst, and the reply is read when Pagina reaches 4.
-                    If ((Pagina And (DimBuffer / 2 - 1)) = 0) Then
-                        If Ok Then Ok = InviaByte(&H10S)
-                        If Ok Then Ok = SendIndirizzo(Indirizzo)
-                    End If
-                    ' Padding words have no line to parse and are sent as &HFF, &HFF.
-                    If Pos1 = -1 Then
-                        Valore1 = 255
-                        Valore2 = &HFF
-                    Else
-                        Pos2 = InStr(Pos1 + 1, Riga, ":")
-                        Valore1 = Val(Mid$(Riga, Pos1 + 1, Pos2 - Pos1))
-                        Valore2 = Val(Mid$(Riga, Pos2 + 1))
-                    End If
-                    If Ok Then Ok = TxByteCodificato(CByte(Valore1 And &HFFS), CShort(Pagina * 2 + 0))
-                    If Ok Then Ok = TxByteCodificato(CByte(Valore2 And &HFFS), CShort(Pagina * 2 + 1))
-                    ' The checksum uses the raw value rotated left by one within 8 bits, then XOR
-                    ' &H20. &H81 gives &H102, then &H03, then &H23.
-                    Valore1 *= 2S
-                    If (Valore1 And &H100S) Then
-                        Valore1 += 1S
-                        Valore1 -= &H100S
-                    End If
-                    Valore1 = Valore1 Xor &H20S
-                    Valore2 *= 2S
-                    If (Valore2 And &H100S) Then
-                        Valore2 += 1S
-                        Valore2 -= &H100S
-                    End If
-                    Valore2 = Valore2 Xor &H20S
-                    CodControl += (Valore1 And &HFFS)
-                    CodControl += (Valore2 And &HFFS)
-                    Pagina += 1
-                    If (Pagina And (DimBuffer / 2 - 1)) = 0 Then
-                        If Ok Then
-                            Ok = False
-                            Try
-                                For J As Byte = 0 To Risposta.Length - 1
-                                    Risposta(J) = MSComm1.ReadByte
-                                Next
-                                Ok = Risposta(0) = 1
-                            Catch ex As Exception
-                            End Try
+                    If Esci Then
+                        ' The start of each checksum block fixes its base address and clears the
+                        ' running sum.
+                        If (Pagina And (DimPagina / 2 - 1)) = 0 Then
+                            IndiceBanco = Indirizzo
+                            CodControl = 0
                         End If
-                    End If
-                    If (Pagina And (DimPagina / 2 - 1)) = 0 Then
-                        ' When a bank ends, Pagina goes back to 0, so the next word triggers
-                        ' EraseBanco and the EOF padding can stop.
-                        If (Pagina And (DimBanco / 2 - 1)) = 0 Then Pagina = 0
-                        CodControl = CodControl And &HFFS
-                        ' The block's byte sum, masked to 8 bits, must equal the device's reply to
-                        ' &H12 plus the block base address.
-                        If Ok Then Ok = InviaByte(&H12S)
-                        If Ok Then Ok = SendIndirizzo(IndiceBanco)
-                        If Ok Then
-                            Ok = False
-                            Try
-                                For J As Byte = 0 To Risposta.Length - 1
-                                    Risposta(J) = MSComm1.ReadByte
-                                Next
-                                Ok = (Risposta(0) = CodControl)
-                            Catch ex As Exception
-                            End Try
+                        ' Pagina 0 marks a new bank, so the bank is checked and cleared at this
+                        ' address before its first word.
+                        If Pagina = 0 Then
+                            If Ok Then Ok = EraseBanco(Indirizzo, DimBanco, DimBuffer)
                         End If
+                        'fare controllo su indirizzo indice con riga
+                        If Not Indirizzo = IndiceBanco + Pagina * 2 Then
+                            Ok = Ok
+                        End If
+                        ' Each burst opens with byte &H10 and its start address. With DimBuffer 8,
+                        ' words 0-3 go in one burst, and the reply is read when Pagina reaches 4.
+                        If ((Pagina And (DimBuffer / 2 - 1)) = 0) Then
+                            If Ok Then Ok = InviaByte(&H10S)
+                            If Ok Then Ok = SendIndirizzo(Indirizzo)
+                        End If
+                        ' Padding words have no line to parse and are sent as &HFF, &HFF.
+                        If Pos1 = -1 Then
+                            Valore1 = 255
+                            Valore2 = &HFF
+                        Else
+                            Pos2 = InStr(Pos1 + 1, Riga, ":")
+                            Valore1 = Val(Mid$(Riga, Pos1 + 1, Pos2 - Pos1))
+                            Valore2 = Val(Mid$(Riga, Pos2 + 1))
+                        End If
+                        If Ok Then Ok = TxByteCodificato(CByte(Valore1 And &HFFS), CShort(Pagina * 2 + 0))
+                        If Ok Then Ok = TxByteCodificato(CByte(Valore2 And &HFFS), CShort(Pagina * 2 + 1))
+                        ' The checksum uses the raw value rotated left by one within 8 bits, then XOR
+                        ' &H20. &H81 gives &H102, then &H03, then &H23.
+                        Valore1 *= 2S
+                        If (Valore1 And &H100S) Then
+                            Valore1 += 1S
+                            Valore1 -= &H100S
+                        End If
+                        Valore1 = Valore1 Xor &H20S
+                        Valore2 *= 2S
+                        If (Valore2 And &H100S) Then
+                            Valore2 += 1S
+                            Valore2 -= &H100S
+                        End If
+                        Valore2 = Valore2 Xor &H20S
+                        CodControl += (Valore1 And &HFFS)
+                        CodControl += (Valore2 And &HFFS)
+                        Pagina += 1
+                        If (Pagina And (DimBuffer / 2 - 1)) = 0 Then
+                            If Ok Then
+                                Ok = False
+                                Try
+                                    For J As Byte = 0 To Risposta.Length - 1
+                                        Risposta(J) = MSComm1.ReadByte
+                                    Next
+                                    Ok = Risposta(0) = 1
+                                Catch ex As Exception
+                                End Try
+                            End If
+                        End If
+                        If (Pagina And (DimPagina / 2 - 1)) = 0 Then
+                            ' When a bank ends, Pagina goes back to 0, so the next word triggers
+                            ' EraseBanco and the EOF padding can stop.
+                            If (Pagina And (DimBanco / 2 - 1)) = 0 Then Pagina = 0
+                            CodControl = CodControl And &HFFS
+                            ' The block's byte sum, masked to 8 bits, must equal the device's reply to
+                            ' &H12 plus the block base address.
+                            If Ok Then Ok = InviaByte(&H12S)
+                            If Ok Then Ok = SendIndirizzo(IndiceBanco)
+                            If Ok Then
+                                Ok = False
+                                Try
+                                    For J As Byte = 0 To Risposta.Length - 1
+                                        Risposta(J) = MSComm1.ReadByte
+                                    Next
+                                    Ok = (Risposta(0) = CodControl)
+                                Catch ex As Exception
+                                End Try
+                            End If
+                        End If
+                        If Not Ok Then Exit Do
                     End If
-                    If Not Ok Then Exit Do
-                End If
-            Loop
-        End If
-        FileClose(1)
+                Loop
+            End If
+        Finally
+            FileClose(1)
+        End Try
         Return Ok
     End Function
 
@@ -445,83 +451,85 @@ Public Class CCheckPoint4updater
 
             RaiseEvent StartTransfer(CInt(Dimensione / 100.0))
             Aperto = ApriComunicazione(Porta)
-            If Not Aperto Then RaiseEvent Errore(ErrCode.ERRTX)
-            If Aperto Then
-                Versione = GetVersione()
-                Aperto = Versione > 0
-            End If
-            If Aperto Then
-                ' With bit &H80 clear, the user is asked to restart the device. Cancelling sets
-                ' Versione to 0, which skips the transfer and raises no error. Pressing OK leaves
-                ' the version unchanged, so ERRNOCOMPAT follows.
-                If (Versione And &H80S) = 0 Then
-                    If Not (MsgBox("Switch on instrument while pressing R and UP", MsgBoxStyle.Question + MsgBoxStyle.OkCancel + MsgBoxStyle.Critical, My.Application.Info.AssemblyName) = vbOK) Then Versione = 0
+            Try
+                If Not Aperto Then RaiseEvent Errore(ErrCode.ERRTX)
+                If Aperto Then
+                    Versione = GetVersione()
+                    Aperto = Versione > 0
                 End If
-            End If
-            'il programma gira ancora
-            If Aperto Then
-                If (Versione And &H80S) Then
-                    'qua trasmetto il file
-                    Aperto = True
-                    Esegui = True
-                    ByteTrasferiti = 0
-                    If Aperto Then
-                        Try
-                            ' Discards one pending byte, then re-queries the version and ignores
-                            ' the result; the Versione read earlier still selects the sizes and
-                            ' header.
-                            For J As Byte = 0 To Risposta.Length - 1
-                                Risposta(J) = MSComm1.ReadByte
-                            Next
-                        Catch ex As Exception
-                        End Try
-                        GetVersione()
-                        ' A failure in this first pass skips the ERRFALLITO event below; only
-                        ' EndTransfer(False) reports it.
-                        Aperto = ScriviFirmware(Versione, NomeFile, False)
+                If Aperto Then
+                    ' With bit &H80 clear, the user is asked to restart the device. Cancelling sets
+                    ' Versione to 0, which skips the transfer and raises no error. Pressing OK reads
+                    ' the version again from the restarted device.
+                    If (Versione And &H80S) = 0 Then
+                        If Not (MsgBox("Switch on instrument while pressing R and UP", MsgBoxStyle.Question + MsgBoxStyle.OkCancel, My.Application.Info.AssemblyName) = vbOK) Then Versione = 0 Else Versione = GetVersione()
                     End If
-                    If Aperto Then
+                End If
+                'il programma gira ancora
+                If Aperto Then
+                    If (Versione And &H80S) Then
+                        'qua trasmetto il file
+                        Aperto = True
+                        Esegui = True
+                        ByteTrasferiti = 0
                         If Aperto Then
                             Try
+                                ' Discards one pending byte, then re-queries the version and ignores
+                                ' the result; the Versione read earlier still selects the sizes and
+                                ' header.
                                 For J As Byte = 0 To Risposta.Length - 1
                                     Risposta(J) = MSComm1.ReadByte
                                 Next
                             Catch ex As Exception
                             End Try
                             GetVersione()
-                            ' The second pass writes the 2048 bank last, after every higher bank
-                            ' has been written.
-                            Aperto = ScriviFirmware(Versione, NomeFile, True)
+                            ' A failure in this first pass skips the ERRFALLITO event below; only
+                            ' EndTransfer(False) reports it.
+                            Aperto = ScriviFirmware(Versione, NomeFile, False)
                         End If
-
-                        ' Byte &HC must be answered with 1 for the update to count as successful.
-                        If Aperto Then Aperto = InviaByte(&HCS)
                         If Aperto Then
-                            Aperto = False
-                            Try
-                                For J As Byte = 0 To Risposta.Length - 1
-                                    Risposta(J) = MSComm1.ReadByte
-                                Next
-                                Aperto = Risposta(0) = 1
-                            Catch ex As Exception
-                            End Try
+                            If Aperto Then
+                                Try
+                                    For J As Byte = 0 To Risposta.Length - 1
+                                        Risposta(J) = MSComm1.ReadByte
+                                    Next
+                                Catch ex As Exception
+                                End Try
+                                GetVersione()
+                                ' The second pass writes the 2048 bank last, after every higher bank
+                                ' has been written.
+                                Aperto = ScriviFirmware(Versione, NomeFile, True)
+                            End If
+
+                            ' Byte &HC must be answered with 1 for the update to count as successful.
+                            If Aperto Then Aperto = InviaByte(&HCS)
+                            If Aperto Then
+                                Aperto = False
+                                Try
+                                    For J As Byte = 0 To Risposta.Length - 1
+                                        Risposta(J) = MSComm1.ReadByte
+                                    Next
+                                    Aperto = Risposta(0) = 1
+                                Catch ex As Exception
+                                End Try
+                            End If
+                            If Not Aperto Then
+                                RaiseEvent Errore(ErrCode.ERRFALLITO)
+                            End If
                         End If
-                        If Not Aperto Then
-                            RaiseEvent Errore(ErrCode.ERRFALLITO)
-                        End If
+                    Else
+                        ' Versione 0 here means the user cancelled, so no error event is raised.
+                        If (Versione > 0) Then RaiseEvent Errore(ErrCode.ERRNOCOMPAT)
                     End If
                 Else
-                    ' Versione 0 here means the user cancelled, so no error event is raised.
-                    If (Versione > 0) Then RaiseEvent Errore(ErrCode.ERRNOCOMPAT)
+                    'usare internaalmente nessuna notifica all'utente
+
                 End If
-            Else
-                'usare internaalmente nessuna notifica all'utente
-
-            End If
-
-            ' The port is closed on every path that opened it, before EndTransfer reports the
-            ' outcome.
-            ChiudiComunicazione()
+            Finally
+                ' The port is closed on every path that opened it, also when reading the file
+                ' throws, before EndTransfer reports the outcome.
+                ChiudiComunicazione()
+            End Try
             RaiseEvent EndTransfer(Aperto)
 
         End If

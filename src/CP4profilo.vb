@@ -1284,208 +1284,209 @@ Public Class CP4profilo
 
 
         Dim sw As New System.IO.StreamWriter(NomeFile)
-        sw.WriteLine("; ********************************************")
-        sw.WriteLine("; * ATTENZIONE: per versione con " & TotInput & " IN e " & TotOutput & "OUT *")
-        sw.WriteLine("; * NON MODIFICARE !                         *")
-        sw.WriteLine("; * questo file viene creato in automatico   *")
-        sw.WriteLine("; * tramite il software CP4setup             *")
-        sw.WriteLine("; ********************************************")
-        sw.WriteLine("")
-        ' The Italian comments written into the file mark these fixed addresses as ones not to
-        ' move.
-        sw.WriteLine("" & vbTab & "org" & vbTab & "0x003000" & vbTab & "; NON SPOSTARE")
-        sw.WriteLine("addressMenu")
-        sw.WriteLine("" & vbTab & "DB" & vbTab & "0xA5,0x55,0xAA,0x00")
-        sw.WriteLine("")
-        ' Same two header words that ComplilaBuffer writes, here left to the assembler as label
-        ' differences.
-        sw.WriteLine("pCfgText" & vbTab & "DW" & vbTab & "(tblTEXTS - pCfgText)")
-        sw.WriteLine("pCfgMenu" & vbTab & "DW" & vbTab & "(tblMENUS - pCfgMenu)")
-        sw.WriteLine("")
-        sw.WriteLine("tblMENUS")
-        ' Each word is iTabMenuI minus the address of its own word (tblMENUS + 2*I), the same
-        ' self-relative offset RiempiBufferMenu computes.
-        For I = 0 To Menu.GetLength(0) - 1
-            sw.WriteLine("" & vbTab & "DW" & vbTab & "(iTabMenu" & I & " - tblMENUS - " & I * 2 & ")")
-        Next I
-        sw.WriteLine("")
-        For I = 0 To Menu.GetLength(0) - 1
-            sw.WriteLine("iTabMenu" & I)
-            sw.WriteLine("" & vbTab & "DB" & vbTab & Menu(I).nVoci & ",0")
-            For t = 0 To Menu(I).nVoci - 1
-                Dim v1 As Byte
-                Dim v2 As Byte
-                ' Same byte packing as the upload buffer. For example, the Configurazione row of
-                ' Main prints as DB 0x04,tConfig,1,0x02.
-                v1 = Menu(I).Voce(t).TipoLinea1 * &H10 + Menu(I).Voce(t).TipoLinea2
-                v2 = Menu(I).Voce(t).PW * &H40 + Menu(I).Voce(t).Cmd
+        Try
+            sw.WriteLine("; ********************************************")
+            sw.WriteLine("; * ATTENZIONE: per versione con " & TotInput & " IN e " & TotOutput & "OUT *")
+            sw.WriteLine("; * NON MODIFICARE !                         *")
+            sw.WriteLine("; * questo file viene creato in automatico   *")
+            sw.WriteLine("; * tramite il software CP4setup             *")
+            sw.WriteLine("; ********************************************")
+            sw.WriteLine("")
+            ' The Italian comments written into the file mark these fixed addresses as ones not to
+            ' move.
+            sw.WriteLine("" & vbTab & "org" & vbTab & "0x003000" & vbTab & "; NON SPOSTARE")
+            sw.WriteLine("addressMenu")
+            sw.WriteLine("" & vbTab & "DB" & vbTab & "0xA5,0x55,0xAA,0x00")
+            sw.WriteLine("")
+            ' Same two header words that ComplilaBuffer writes, here left to the assembler as label
+            ' differences.
+            sw.WriteLine("pCfgText" & vbTab & "DW" & vbTab & "(tblTEXTS - pCfgText)")
+            sw.WriteLine("pCfgMenu" & vbTab & "DW" & vbTab & "(tblMENUS - pCfgMenu)")
+            sw.WriteLine("")
+            sw.WriteLine("tblMENUS")
+            ' Each word is iTabMenuI minus the address of its own word (tblMENUS + 2*I), the same
+            ' self-relative offset RiempiBufferMenu computes.
+            For I = 0 To Menu.GetLength(0) - 1
+                sw.WriteLine("" & vbTab & "DW" & vbTab & "(iTabMenu" & I & " - tblMENUS - " & I * 2 & ")")
+            Next I
+            sw.WriteLine("")
+            For I = 0 To Menu.GetLength(0) - 1
+                sw.WriteLine("iTabMenu" & I)
+                sw.WriteLine("" & vbTab & "DB" & vbTab & Menu(I).nVoci & ",0")
+                For t = 0 To Menu(I).nVoci - 1
+                    Dim v1 As Byte
+                    Dim v2 As Byte
+                    ' Same byte packing as the upload buffer. For example, the Configurazione row of
+                    ' Main prints as DB 0x04,tConfig,1,0x02.
+                    v1 = Menu(I).Voce(t).TipoLinea1 * &H10 + Menu(I).Voce(t).TipoLinea2
+                    v2 = Menu(I).Voce(t).PW * &H40 + Menu(I).Voce(t).Cmd
+                    TestoASM = "" & vbTab & "DB" & vbTab
+                    Valore = "0x" & v1.ToString("X2")
+                    TestoASM = TestoASM & Valore & ","
+                    ' Text halves print the textName symbol and value halves the Valori symbol.
+                    ' SubMenu and NomeSetPoint halves print the raw number, so a submenu row shows the
+                    ' idMenu number.
+                    If Menu(I).Voce(t).TipoLinea1 = TipoLinea.TestoDestra Or Menu(I).Voce(t).TipoLinea1 = TipoLinea.TestoSinistra Then
+                        Valore = [Enum].GetNames(GetType(textName))(Menu(I).Voce(t).Testo1)
+                    ElseIf Menu(I).Voce(t).TipoLinea1 = TipoLinea.ValoreDestra Or Menu(I).Voce(t).TipoLinea1 = TipoLinea.ValoreSinistra Then
+                        Valore = [Enum].GetNames(GetType(Valori))(Menu(I).Voce(t).Testo1)
+                    Else
+                        Valore = CStr(Menu(I).Voce(t).Testo1)
+                    End If
+                    TestoASM = TestoASM & Valore & ","
+
+                    ' [Enum].GetNames orders by value, so indexing it by the stored number gives the
+                    ' right name only while the enum values run 0..n-1.
+                    If Menu(I).Voce(t).TipoLinea2 = TipoLinea.TestoDestra Or Menu(I).Voce(t).TipoLinea2 = TipoLinea.TestoSinistra Then
+                        Valore = [Enum].GetNames(GetType(textName))(Menu(I).Voce(t).Testo2)
+                    ElseIf Menu(I).Voce(t).TipoLinea2 = TipoLinea.ValoreDestra Or Menu(I).Voce(t).TipoLinea2 = TipoLinea.ValoreSinistra Then
+                        Valore = [Enum].GetNames(GetType(Valori))(Menu(I).Voce(t).Testo2)
+                    Else
+                        Valore = CStr(Menu(I).Voce(t).Testo2)
+                    End If
+                    TestoASM = TestoASM & Valore & ","
+                    Valore = "0x" & v2.ToString("X2")
+                    TestoASM = TestoASM & Valore
+                    sw.WriteLine(TestoASM)
+                Next
+
+            Next I
+            sw.WriteLine("")
+            sw.WriteLine("tblTEXTS")
+            ' Self-relative offsets again: each word holds the address of p<name> minus the address of
+            ' the word itself.
+            For I = 0 To Testo.GetLength(0) - 1
+                Valore = [Enum].GetNames(GetType(textName))(I)
+                sw.WriteLine("" & vbTab & "DW" & vbTab & "(p" & Valore & " - tblTEXTS - " & I * 2 & ")")
+            Next
+            sw.WriteLine("")
+            For I = 0 To Testo.GetLength(0) - 1
+                Valore = [Enum].GetNames(GetType(textName))(I)
+                ' Each text gets an equ with its index and a p-prefixed label; PadRight(20) and
+                ' PadRight(19) after the extra p keep both columns aligned.
+                sw.WriteLine(Valore.PadRight(20) & vbTab & "equ" & vbTab & I)
+                sw.WriteLine("p" & Valore.PadRight(19) & vbTab & "DB" & vbTab & Len(Testo(I).Txt) & ",""" & Testo(I).Txt & """")
+            Next
+
+            sw.WriteLine("")
+            ' Default name strings are padded to 20 characters each.
+            sw.WriteLine("" & vbTab & "org" & vbTab & "0x003B80" & vbTab & "; NON SPOSTARE")
+            sw.WriteLine("addressNoRamSetup")
+            sw.WriteLine("strname" & vbTab & "DB" & vbTab & """CHECK POINT         """)
+            sw.WriteLine("val0name" & vbTab & "DB" & vbTab & """SET POINT 0         """)
+            sw.WriteLine("val1name" & vbTab & "DB" & vbTab & """SET POINT 1         """)
+            sw.WriteLine("val2name" & vbTab & "DB" & vbTab & """SET POINT 2         """)
+            sw.WriteLine("val3name" & vbTab & "DB" & vbTab & """SET POINT 3         """)
+
+            sw.WriteLine("")
+            ' Default setup values that go into the assembled image: offset 0, gain 1000, 0 decimals
+            ' with unit 1, threshold 40, hysteresis 20 and timeout 0.
+            sw.WriteLine("" & vbTab & "org" & vbTab & "0x003C00" & vbTab & "; NON SPOSTARE")
+            sw.WriteLine("addressSetup")
+            sw.WriteLine("" & vbTab & "DW" & vbTab & 0 & vbTab & "; voffset")
+            sw.WriteLine("" & vbTab & "DW" & vbTab & 1000 & vbTab & "; vgain")
+            sw.WriteLine("" & vbTab & "DB" & vbTab & 0 & "," & 1 & vbTab & "; vdecim,vum")
+            sw.WriteLine("" & vbTab & "DW" & vbTab & 40 & vbTab & "; vsoglia")
+            sw.WriteLine("" & vbTab & "DW" & vbTab & 20 & vbTab & "; vhysteresis")
+            sw.WriteLine("" & vbTab & "DW" & vbTab & 0 & vbTab & "; timeout")
+            sw.WriteLine("" & vbTab & "DB" & vbTab & "vAttuale,vPicco" & vbTab & "; fieldUP")
+            sw.WriteLine("" & vbTab & "DB" & vbTab & "vEsito,vNULL" & vbTab & "; fieldDW")
+            sw.WriteLine("" & vbTab & "DB" & vbTab & 0 & "," & 0 & vbTab & "; opzstr")
+            ' The same option word Invia sends through SetupOptions.
+            sw.WriteLine("" & vbTab & "DW" & vbTab & _strCfg & vbTab & "; strcfg")
+            TestoASM = "" & vbTab & "DB" & vbTab
+            ' Version 4 and later get eight input functions, eight output functions and eight zero
+            ' bytes. Earlier ones get eight input functions, eight input indices, four output
+            ' functions and four output indices. Both layouts take 24 bytes, so pwUtente and the
+            ' fields after it keep the same address.
+            If (IDversione >= 4) Then
+                Dim NumI As Integer = 8
+                For I = 0 To NumI - 1
+                    Valore = [Enum].GetNames(GetType(InputType))(_ingresso(I).funzione)
+                    TestoASM = TestoASM & Valore
+                    If I <> (NumI - 1) Then
+                        TestoASM = TestoASM & ","
+                    End If
+                Next
+                sw.WriteLine(TestoASM & vbTab & "; tipoInp")
+
+                NumI = 8
                 TestoASM = "" & vbTab & "DB" & vbTab
-                Valore = "0x" & v1.ToString("X2")
-                TestoASM = TestoASM & Valore & ","
-                ' Text halves print the textName symbol and value halves the Valori symbol.
-                ' SubMenu and NomeSetPoint halves print the raw number, so a submenu row shows the
-                ' idMenu number.
-                If Menu(I).Voce(t).TipoLinea1 = TipoLinea.TestoDestra Or Menu(I).Voce(t).TipoLinea1 = TipoLinea.TestoSinistra Then
-                    Valore = [Enum].GetNames(GetType(textName))(Menu(I).Voce(t).Testo1)
-                ElseIf Menu(I).Voce(t).TipoLinea1 = TipoLinea.ValoreDestra Or Menu(I).Voce(t).TipoLinea1 = TipoLinea.ValoreSinistra Then
-                    Valore = [Enum].GetNames(GetType(Valori))(Menu(I).Voce(t).Testo1)
-                Else
-                    Valore = CStr(Menu(I).Voce(t).Testo1)
-                End If
-                TestoASM = TestoASM & Valore & ","
-
-                ' [Enum].GetNames orders by value, so indexing it by the stored number gives the
-                ' right name only while the enum values run 0..n-1.
-                If Menu(I).Voce(t).TipoLinea2 = TipoLinea.TestoDestra Or Menu(I).Voce(t).TipoLinea2 = TipoLinea.TestoSinistra Then
-                    Valore = [Enum].GetNames(GetType(textName))(Menu(I).Voce(t).Testo2)
-                ElseIf Menu(I).Voce(t).TipoLinea2 = TipoLinea.ValoreDestra Or Menu(I).Voce(t).TipoLinea2 = TipoLinea.ValoreSinistra Then
-                    Valore = [Enum].GetNames(GetType(Valori))(Menu(I).Voce(t).Testo2)
-                Else
-                    Valore = CStr(Menu(I).Voce(t).Testo2)
-                End If
-                TestoASM = TestoASM & Valore & ","
-                Valore = "0x" & v2.ToString("X2")
-                TestoASM = TestoASM & Valore
-                sw.WriteLine(TestoASM)
-            Next
-
-        Next I
-        sw.WriteLine("")
-        sw.WriteLine("tblTEXTS")
-        ' Self-relative offsets again: each word holds the address of p<name> minus the address of
-        ' the word itself.
-        For I = 0 To Testo.GetLength(0) - 1
-            Valore = [Enum].GetNames(GetType(textName))(I)
-            sw.WriteLine("" & vbTab & "DW" & vbTab & "(p" & Valore & " - tblTEXTS - " & I * 2 & ")")
-        Next
-        sw.WriteLine("")
-        For I = 0 To Testo.GetLength(0) - 1
-            Valore = [Enum].GetNames(GetType(textName))(I)
-            ' Each text gets an equ with its index and a p-prefixed label; PadRight(20) and
-            ' PadRight(19) after the extra p keep both columns aligned.
-            sw.WriteLine(Valore.PadRight(20) & vbTab & "equ" & vbTab & I)
-            sw.WriteLine("p" & Valore.PadRight(19) & vbTab & "DB" & vbTab & Len(Testo(I).Txt) & ",""" & Testo(I).Txt & """")
-        Next
-
-        sw.WriteLine("")
-        ' Default name strings are padded to 20 characters each.
-        sw.WriteLine("" & vbTab & "org" & vbTab & "0x003B80" & vbTab & "; NON SPOSTARE")
-        sw.WriteLine("addressNoRamSetup")
-        sw.WriteLine("strname" & vbTab & "DB" & vbTab & """CHECK POINT         """)
-        sw.WriteLine("val0name" & vbTab & "DB" & vbTab & """SET POINT 0         """)
-        sw.WriteLine("val1name" & vbTab & "DB" & vbTab & """SET POINT 1         """)
-        sw.WriteLine("val2name" & vbTab & "DB" & vbTab & """SET POINT 2         """)
-        sw.WriteLine("val3name" & vbTab & "DB" & vbTab & """SET POINT 3         """)
-
-        sw.WriteLine("")
-        ' Default setup values that go into the assembled image: offset 0, gain 1000, 0 decimals
-        ' with unit 1, threshold 40, hysteresis 20 and timeout 0.
-        sw.WriteLine("" & vbTab & "org" & vbTab & "0x003C00" & vbTab & "; NON SPOSTARE")
-        sw.WriteLine("addressSetup")
-        sw.WriteLine("" & vbTab & "DW" & vbTab & 0 & vbTab & "; voffset")
-        sw.WriteLine("" & vbTab & "DW" & vbTab & 1000 & vbTab & "; vgain")
-        sw.WriteLine("" & vbTab & "DB" & vbTab & 0 & "," & 1 & vbTab & "; vdecim,vum")
-        sw.WriteLine("" & vbTab & "DW" & vbTab & 40 & vbTab & "; vsoglia")
-        sw.WriteLine("" & vbTab & "DW" & vbTab & 20 & vbTab & "; vhysteresis")
-        sw.WriteLine("" & vbTab & "DW" & vbTab & 0 & vbTab & "; timeout")
-        sw.WriteLine("" & vbTab & "DB" & vbTab & "vAttuale,vPicco" & vbTab & "; fieldUP")
-        sw.WriteLine("" & vbTab & "DB" & vbTab & "vEsito,vNULL" & vbTab & "; fieldDW")
-        sw.WriteLine("" & vbTab & "DB" & vbTab & 0 & "," & 0 & vbTab & "; opzstr")
-        ' The same option word Invia sends through SetupOptions.
-        sw.WriteLine("" & vbTab & "DW" & vbTab & _strCfg & vbTab & "; strcfg")
-        TestoASM = "" & vbTab & "DB" & vbTab
-        ' Version 4 and later get eight input functions, eight output functions and eight zero
-        ' bytes. Earlier ones get eight input functions, eight input indices, four output
-        ' functions and four output indices. Both layouts take 24 bytes, so pwUtente and the
-        ' fields after it keep the same address.
-        If (IDversione >= 4) Then
-            Dim NumI As Integer = 8
-            For I = 0 To NumI - 1
-                Valore = [Enum].GetNames(GetType(InputType))(_ingresso(I).funzione)
-                TestoASM = TestoASM & Valore
-                If I <> (NumI - 1) Then
-                    TestoASM = TestoASM & ","
-                End If
-            Next
-            sw.WriteLine(TestoASM & vbTab & "; tipoInp")
-
-            NumI = 8
-            TestoASM = "" & vbTab & "DB" & vbTab
-            For I = 0 To NumI - 1
-                Valore = [Enum].GetNames(GetType(OutputType))(_uscita(I).funzione)
-                TestoASM = TestoASM & Valore
-                If I <> (NumI - 1) Then
-                    TestoASM = TestoASM & ","
-                End If
-            Next
-            sw.WriteLine(TestoASM & vbTab & "; tipoOut")
+                For I = 0 To NumI - 1
+                    Valore = [Enum].GetNames(GetType(OutputType))(_uscita(I).funzione)
+                    TestoASM = TestoASM & Valore
+                    If I <> (NumI - 1) Then
+                        TestoASM = TestoASM & ","
+                    End If
+                Next
+                sw.WriteLine(TestoASM & vbTab & "; tipoOut")
 
 
-            NumI = 8
-            TestoASM = "" & vbTab & "DB" & vbTab
-            For I = 0 To NumI - 1
-                TestoASM = TestoASM & "0"
-                If I <> (NumI - 1) Then
-                    TestoASM = TestoASM & ","
-                End If
-            Next
-            sw.WriteLine(TestoASM & vbTab & "; free memory")
-        Else
-            ' Older layout: it carries the input and output indices that the newer layout leaves
-            ' out, for the first four outputs only.
-            Dim NumI As Integer = 8
-            For I = 0 To NumI - 1
-                Valore = [Enum].GetNames(GetType(InputType))(_ingresso(I).funzione)
-                TestoASM = TestoASM & Valore
-                If I <> (NumI - 1) Then
-                    TestoASM = TestoASM & ","
-                End If
-            Next
-            sw.WriteLine(TestoASM & vbTab & "; tipoInp")
+                NumI = 8
+                TestoASM = "" & vbTab & "DB" & vbTab
+                For I = 0 To NumI - 1
+                    TestoASM = TestoASM & "0"
+                    If I <> (NumI - 1) Then
+                        TestoASM = TestoASM & ","
+                    End If
+                Next
+                sw.WriteLine(TestoASM & vbTab & "; free memory")
+            Else
+                ' Older layout: it carries the input and output indices that the newer layout leaves
+                ' out, for the first four outputs only.
+                Dim NumI As Integer = 8
+                For I = 0 To NumI - 1
+                    Valore = [Enum].GetNames(GetType(InputType))(_ingresso(I).funzione)
+                    TestoASM = TestoASM & Valore
+                    If I <> (NumI - 1) Then
+                        TestoASM = TestoASM & ","
+                    End If
+                Next
+                sw.WriteLine(TestoASM & vbTab & "; tipoInp")
 
-            TestoASM = "" & vbTab & "DB" & vbTab
-            For I = 0 To NumI - 1
-                TestoASM = TestoASM & _ingresso(I).indice
-                If I <> (NumI - 1) Then
-                    TestoASM = TestoASM & ","
-                End If
-            Next
-            sw.WriteLine(TestoASM & vbTab & "; datiInp")
+                TestoASM = "" & vbTab & "DB" & vbTab
+                For I = 0 To NumI - 1
+                    TestoASM = TestoASM & _ingresso(I).indice
+                    If I <> (NumI - 1) Then
+                        TestoASM = TestoASM & ","
+                    End If
+                Next
+                sw.WriteLine(TestoASM & vbTab & "; datiInp")
 
-            NumI = 4
-            TestoASM = "" & vbTab & "DB" & vbTab
-            For I = 0 To NumI - 1
-                Valore = [Enum].GetNames(GetType(OutputType))(_uscita(I).funzione)
-                TestoASM = TestoASM & Valore
-                If I <> (NumI - 1) Then
-                    TestoASM = TestoASM & ","
-                End If
-            Next
-            sw.WriteLine(TestoASM & vbTab & "; tipoOut")
-
-
-            TestoASM = "" & vbTab & "DB" & vbTab
-            For I = 0 To NumI - 1
-                TestoASM = TestoASM & _uscita(I).indice
-                If I <> (NumI - 1) Then
-                    TestoASM = TestoASM & ","
-                End If
-            Next
-            sw.WriteLine(TestoASM & vbTab & "; datiOut")
-        End If
-        ' Password words and timing bytes are written as fixed defaults; none comes from the
-        ' profile.
-        sw.WriteLine("" & vbTab & "DW" & vbTab & 0 & vbTab & "; pwUtente")
-        sw.WriteLine("" & vbTab & "DW" & vbTab & 9724 & vbTab & "; pwConfig")
-        sw.WriteLine("" & vbTab & "DW" & vbTab & 0 & vbTab & "; pwSblocco")
-        sw.WriteLine("" & vbTab & "DB" & vbTab & 0 & "," & 0 & vbTab & "; tPotenza,tChiudeOtt")
-        sw.WriteLine("" & vbTab & "DB" & vbTab & 15 & "," & 0 & vbTab & "; tApreOtt,tLiberaAvv")
-        sw.WriteLine("" & vbTab & "DB" & vbTab & 15 & "," & 0 & vbTab & "; tApreAvv,tXXX")
+                NumI = 4
+                TestoASM = "" & vbTab & "DB" & vbTab
+                For I = 0 To NumI - 1
+                    Valore = [Enum].GetNames(GetType(OutputType))(_uscita(I).funzione)
+                    TestoASM = TestoASM & Valore
+                    If I <> (NumI - 1) Then
+                        TestoASM = TestoASM & ","
+                    End If
+                Next
+                sw.WriteLine(TestoASM & vbTab & "; tipoOut")
 
 
-        ' The writer is closed only here, after every line has been written, so the file is
-        ' complete only when this point is reached.
-        sw.Close()
+                TestoASM = "" & vbTab & "DB" & vbTab
+                For I = 0 To NumI - 1
+                    TestoASM = TestoASM & _uscita(I).indice
+                    If I <> (NumI - 1) Then
+                        TestoASM = TestoASM & ","
+                    End If
+                Next
+                sw.WriteLine(TestoASM & vbTab & "; datiOut")
+            End If
+            ' Password words and timing bytes are written as fixed defaults; none comes from the
+            ' profile.
+            sw.WriteLine("" & vbTab & "DW" & vbTab & 0 & vbTab & "; pwUtente")
+            sw.WriteLine("" & vbTab & "DW" & vbTab & 9724 & vbTab & "; pwConfig")
+            sw.WriteLine("" & vbTab & "DW" & vbTab & 0 & vbTab & "; pwSblocco")
+            sw.WriteLine("" & vbTab & "DB" & vbTab & 0 & "," & 0 & vbTab & "; tPotenza,tChiudeOtt")
+            sw.WriteLine("" & vbTab & "DB" & vbTab & 15 & "," & 0 & vbTab & "; tApreOtt,tLiberaAvv")
+            sw.WriteLine("" & vbTab & "DB" & vbTab & 15 & "," & 0 & vbTab & "; tApreAvv,tXXX")
+        Finally
+            ' The writer is closed here also when a line fails, so the file is not left open; the
+            ' file is complete only when every line has been written.
+            sw.Close()
+        End Try
 
         Return Esito
     End Function

@@ -15,8 +15,8 @@ Public Class FMain
     Private WithEvents CP4 As New CCheckPoint4
     ''' <summary>
     ''' Read by the shared UpdateTransfer handler: while it is False, every progress event asks the
-    ''' sender to stop. Only mnuUpdate_Click sets it, to True, just before the firmware update
-    ''' starts.
+    ''' sender to stop. mnuUpdate_Click and the profile send set it to True just before their
+    ''' transfer starts.
     ''' </summary>
     Private Esegui As Boolean
     ''' <summary>
@@ -361,6 +361,7 @@ Public Class FMain
                     Ris = False
                 End If
                 If Ris Then
+                    Esegui = True
                     Ris = Profilo.Invia(CP4)
                     If Ris Then
                         MsgBox("Successfully", MsgBoxStyle.Information, My.Application.Info.AssemblyName)

@@ -64,6 +64,25 @@ Public Class FirmwareTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A file that holds only the start of the 2048 bank, with a blank line in it: the rest of the
+    ''' bank is padded with &amp;HFF words in the second pass, which must end.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdatePadsAPartFirstBankAndSkipsABlankLine()
+        Dim Nome As String = FileFirmware("1E", "2048:78:66", "", "2050:80:68", "2112:85:99")
+        Using Strumento As New Instrumento("/dev/ttyUSB88", "--boot 0x8E")
+            Reset(Strumento)
+            Dim Aggiornamento = Task.Run(Function() Updater.UpdateFirmware(Strumento.Porta, Nome))
+            Assert.True(Aggiornamento.Wait(60000))
+            Assert.True(Aggiornamento.Result)
+            Assert.True(Strumento.Attendi("firmware written"))
+            For Each Riga In {"2048:78:66", "2050:80:68", "2052:255:255", "2110:255:255", "2112:85:99"}
+                Assert.Contains(Riga, Strumento.Righe)
+            Next
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UpdateFailsOnAnInstrumentNotInBootModeOrAFileOfAnotherVersion()
         Dim Nome As String = FileFirmware("11", "2112:85:99")

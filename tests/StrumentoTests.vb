@@ -27,6 +27,13 @@ Public Class StrumentoTests
             Assert.Contains("configuration address 23 = 8", Strumento.Righe)
             Assert.Contains("configuration address 20 = 0", Strumento.Righe)
             Assert.Contains("configuration address 33 = 8", Strumento.Righe)
+
+            ' A progress handler that asks to stop ends the send before the setup is written.
+            AddHandler CP4.UpdateTransfer, Sub(Trasfered As Integer, ByRef Annulla As Boolean) Annulla = True
+            Assert.True(CP4.ApriComunicazione(Strumento.Porta))
+            Assert.False(Profilo.Invia(CP4))
+            Assert.False(Fine)
+            CP4.ChiudiComunicazione()
         End Using
     End Sub
 
