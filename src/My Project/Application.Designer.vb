@@ -19,7 +19,14 @@ Namespace My
         End Sub
 
         Private Sub MyApplication_Shutdown(sender As Object, e As EventArgs) Handles Me.Shutdown
-            If Me.SaveMySettingsOnExit Then My.Settings.Save()
+            If Me.SaveMySettingsOnExit Then
+                ' Mono writes a setting that still holds its default as empty, which would replace
+                ' that default in the next run, so each one is set to its own value first.
+                For Each Impostazione As Global.System.Configuration.SettingsProperty In My.Settings.Properties
+                    My.Settings(Impostazione.Name) = My.Settings(Impostazione.Name)
+                Next
+                My.Settings.Save()
+            End If
         End Sub
     End Class
 End Namespace
