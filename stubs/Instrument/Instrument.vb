@@ -256,10 +256,10 @@ Module Instrument
                 End If
             Case &HC
                 Invia(1)
-                Scrivi("firmware written: " & Parole.Count & " words")
                 For Each a In Parole
                     Scrivi(a & ":" & Cella(a) & ":" & Cella(a + 1))
                 Next
+                Scrivi("firmware written: " & Parole.Count & " words")
                 Parole.Clear()
                 Return False
         End Select
