@@ -9,8 +9,8 @@ Imports System.IO.Ports
 ''' </summary>
 Public Class CCheckPoint4
     ''' <summary>
-    ''' Values placed in buffTX(1) as the command byte. Several methods also write the same command
-    ''' values, such as 5, 6, &amp;H13 and &amp;H14, as literals.
+    ''' Values placed in buffTX(1) as the command byte. The one-frame input and output writes of
+    ''' levels 0 and 1 send commands 4 and 5 with their own layout, as literals.
     ''' </summary>
     Private Enum CmdCode
         cmdGETINFO = 1
@@ -126,18 +126,8 @@ Public Class CCheckPoint4
 
         Ris = ReadProtocollo()
         If (Ris) Then Ris = ((Setup.Protocollo = &H1B) Or (Setup.Protocollo = &H28))
-        If (Ris) Then
-        End If
 
         If (Ris) Then Ris = ReadProperty()
-        If (Ris) Then
-        End If
-
-        If (Ris) Then
-        End If
-
-        If (Ris) Then
-        End If
 
         Return Ris
     End Function
@@ -283,7 +273,6 @@ Public Class CCheckPoint4
             ' Replies longer than 50 would not fit in buffRX, so they are rejected before any
             ' payload is read.
             If (Ris) Then Ris = (buffRX(0) <= 50)
-            If (Not Ris) Then Ris = Ris
             If (Ris) Then
                 ' The reply checksum follows the same rule as the request: sum the length and
                 ' payload, keep the low byte, and use 1 in place of 0.
@@ -306,12 +295,6 @@ Public Class CCheckPoint4
                     If (CheckSum = 0) Then CheckSum = &H1
                     If (CheckSum <> Dato) Then
                         Ris = False
-                        buffRX(0) = buffRX(0)
-                        buffRX(1) = buffRX(1)
-                        buffRX(2) = buffRX(2)
-                        buffRX(3) = buffRX(3)
-                        buffRX(4) = buffRX(4)
-                        buffRX(5) = buffRX(5)
                     End If
                 End If
                 ' Converts the length to a payload count. For example, a length byte of 2 followed
@@ -319,8 +302,6 @@ Public Class CCheckPoint4
                 ' shape most callers check for.
                 If (Ris) Then buffRX(0) -= 1
             End If
-
-            If (Not Ris) Then Ris = Ris
 
         End If
 
@@ -388,7 +369,7 @@ Public Class CCheckPoint4
         If (Setup.Estensione >= 4) Then
             If (Ris) Then
                 buffTX(0) = &H4
-                buffTX(1) = &H5
+                buffTX(1) = CmdCode.cmdSETBYTECONFIG
                 buffTX(2) = &HA5
                 buffTX(3) = 20 + Porta
                 buffTX(4) = Funzione
@@ -403,7 +384,7 @@ Public Class CCheckPoint4
             If (Setup.Estensione > 1) Then
                 If (Ris) Then
                     buffTX(0) = &H4
-                    buffTX(1) = &H5
+                    buffTX(1) = CmdCode.cmdSETBYTECONFIG
                     buffTX(2) = &HA5
                     buffTX(3) = 20 + Porta
                     buffTX(4) = Funzione
@@ -417,7 +398,7 @@ Public Class CCheckPoint4
 
                 If (Ris) Then
                     buffTX(0) = &H4
-                    buffTX(1) = &H5
+                    buffTX(1) = CmdCode.cmdSETBYTECONFIG
                     buffTX(2) = &HA5
                     buffTX(3) = 20 + Porta + InputCount
                     buffTX(4) = IIf(PortIndex < 0, 0, PortIndex)
@@ -455,7 +436,7 @@ Public Class CCheckPoint4
         If (Setup.Estensione >= 4) Then
             If (Ris) Then
                 buffTX(0) = &H4
-                buffTX(1) = &H5
+                buffTX(1) = CmdCode.cmdSETBYTECONFIG
                 buffTX(2) = &HA5
                 buffTX(3) = 28 + Porta
                 buffTX(4) = funzione
@@ -469,7 +450,7 @@ Public Class CCheckPoint4
             If (Setup.Estensione > 1) Then
                 If (Ris) Then
                     buffTX(0) = &H4
-                    buffTX(1) = &H5
+                    buffTX(1) = CmdCode.cmdSETBYTECONFIG
                     buffTX(2) = &HA5
                     buffTX(3) = 20 + Porta + (InputCount * 2)
                     buffTX(4) = funzione
@@ -479,7 +460,7 @@ Public Class CCheckPoint4
                 End If
                 If (Ris) Then
                     buffTX(0) = &H4
-                    buffTX(1) = &H5
+                    buffTX(1) = CmdCode.cmdSETBYTECONFIG
                     buffTX(2) = &HA5
                     buffTX(3) = 20 + Porta + (InputCount * 2) + OutputCount
                     buffTX(4) = IIf(PortIndex < 0, 0, PortIndex)
@@ -523,7 +504,7 @@ Public Class CCheckPoint4
         If (Setup.Estensione > 1) Then
             If (Ris) Then
                 buffTX(0) = &H4
-                buffTX(1) = &H5
+                buffTX(1) = CmdCode.cmdSETBYTECONFIG
                 buffTX(2) = &HA5
                 buffTX(3) = &H12
                 buffTX(4) = Dati(0)
@@ -533,7 +514,7 @@ Public Class CCheckPoint4
             End If
             If (Ris) Then
                 buffTX(0) = &H4
-                buffTX(1) = &H5
+                buffTX(1) = CmdCode.cmdSETBYTECONFIG
                 buffTX(2) = &HA5
                 buffTX(3) = &H13
                 buffTX(4) = Dati(1)
@@ -552,9 +533,7 @@ Public Class CCheckPoint4
     ''' succeeded, without checking the reply payload.
     ''' </summary>
     Public Function WriteConfigurazione() As Boolean
-        Dim Ris As Boolean
-        Ris = InviaComando(CmdCode.cmdENDSETUP)
-        Return Ris
+        Return InviaComando(CmdCode.cmdENDSETUP)
     End Function
 
     ''' <summary>
@@ -575,7 +554,7 @@ Public Class CCheckPoint4
         Random = Math.Round(Rnd() * &H100) And &HFF
 
         buffTX(0) = &H3
-        buffTX(1) = &H13
+        buffTX(1) = CmdCode.cmdGETPASSWORD
         buffTX(2) = iPW
         buffTX(3) = Random
         Ris = Invia()
@@ -639,7 +618,7 @@ Public Class CCheckPoint4
         Dati = BitConverter.GetBytes(Password)
 
         Me.buffTX(0) = &H5
-        Me.buffTX(1) = &H14
+        Me.buffTX(1) = CmdCode.cmdSETPASSWORD
         Me.buffTX(2) = iPW
         Me.buffTX(3) = Dati(0)
         Me.buffTX(4) = Dati(1)
@@ -670,7 +649,7 @@ Public Class CCheckPoint4
         RaiseEvent StartTransfer(SizeBuffer)
 
         buffTX(0) = 3
-        buffTX(1) = 6
+        buffTX(1) = CmdCode.cmdWRITEFLASH
         buffTX(2) = 2
         buffTX(3) = 1
         Ris = Invia()
@@ -692,7 +671,7 @@ Public Class CCheckPoint4
 
         If (Ris) Then
             buffTX(0) = 2
-            buffTX(1) = 6
+            buffTX(1) = CmdCode.cmdWRITEFLASH
             buffTX(2) = 3
             Ris = Invia()
 
@@ -725,7 +704,7 @@ Public Class CCheckPoint4
                 If (ProgressCount = 64) Then
                     If (Ris) Then
                         buffTX(0) = 2
-                        buffTX(1) = 6
+                        buffTX(1) = CmdCode.cmdWRITEFLASH
                         buffTX(2) = 5
                         Ris = Invia()
 
@@ -742,8 +721,6 @@ Public Class CCheckPoint4
 
                 If (Ris) Then
                     Ris = SendByteMenuText(Buffer(I))
-                    If (Not Ris) Then
-                    End If
                 End If
                 If (Not Ris) Then Exit For
                 ProgressCount += 1
@@ -753,7 +730,7 @@ Public Class CCheckPoint4
             ' fixed bytes &HA5, &H55, &HAA and 0.
             If (Ris) Then
                 buffTX(0) = 6
-                buffTX(1) = 6
+                buffTX(1) = CmdCode.cmdWRITEFLASH
                 buffTX(2) = 6
                 buffTX(3) = &HA5
                 buffTX(4) = &H55
@@ -801,18 +778,18 @@ Public Class CCheckPoint4
     ''' Reads the write-status byte through subcommand 1. Only a reply with exactly one payload byte
     ''' is accepted.
     ''' </summary>
-    Private Function ReadWriteTextFlags(ByRef Falgs As Byte) As Boolean
+    Private Function ReadWriteTextFlags(ByRef Flags As Byte) As Boolean
         Dim Ris As Boolean
 
 
         Me.buffTX(0) = 2
-        Me.buffTX(1) = 6
+        Me.buffTX(1) = CmdCode.cmdWRITEFLASH
         Me.buffTX(2) = 1
         Ris = Invia()
 
         If (Not Ris) Then Return (False)
         If (Not (buffRX(0) = 1)) Then Return (False)
-        Falgs = buffRX(1)
+        Flags = buffRX(1)
 
         Return (True)
 
@@ -826,7 +803,7 @@ Public Class CCheckPoint4
         Dim Ris As Boolean
 
         Me.buffTX(0) = 3
-        Me.buffTX(1) = 6
+        Me.buffTX(1) = CmdCode.cmdWRITEFLASH
         Me.buffTX(2) = 4
         Me.buffTX(3) = Dato
         Ris = Invia()
