@@ -33,9 +33,8 @@ Public Class FMain
 
     Private Sub FMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         If daSalvare Then
-            ' AbortRetryIgnore (2) Or OkCancel (1) gives 3, the Yes/No/Cancel button set.
             ' Answering No falls through and lets the form close without saving.
-            Dim r As MsgBoxResult = MsgBox("Save changes?", MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Question)
+            Dim r As MsgBoxResult = MsgBox("Save changes?", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question)
             If r = MsgBoxResult.Yes Then
                 ' If the save fails, or its file dialog is cancelled, the form stays open so the
                 ' edits are kept.
@@ -326,7 +325,7 @@ Public Class FMain
         If daSalvare Then
             ' Same Yes/No/Cancel box as on closing. Cancel, or a failed save, leaves daSalvare
             ' True, so the open below is skipped.
-            Dim r As MsgBoxResult = MsgBox("Save changes?", MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Question)
+            Dim r As MsgBoxResult = MsgBox("Save changes?", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question)
             If r = MsgBoxResult.Yes Then
                 If SalvaProfilo(Profilo, False) Then daSalvare = False
 
@@ -380,7 +379,6 @@ Public Class FMain
 
     Private Sub WriteProfileAsAssemblerFileToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles WriteProfileAsAssemblerFileToolStripMenuItem.Click
         Dim Ris As Boolean
-        Dim DsplLineSp As Boolean = False
         ' These defaults equal the values chosen by answering No.
         Dim FlashSize As Byte = 8
         Dim EEpromsize As Byte = 8
@@ -394,10 +392,9 @@ Public Class FMain
         SaveFileDialog1.InitialDirectory = GetDirectoryName(My.Settings.MenuFile)
         Dim dr As DialogResult = SaveFileDialog1.ShowDialog()
         If dr = DialogResult.OK Then
-            ' Same style sum as the other prompts, giving Yes/No/Cancel, with DefaultButton2
-            ' making No the default. Yes selects 8, 4, 3, No selects 8, 8, 4, and Cancel skips
+            ' No is the default button. Yes selects 8, 4, 3, No selects 8, 8, 4, and Cancel skips
             ' writing.
-            dr = MsgBox("Is the old hardware version 1 (before 19/06/2017)?", MsgBoxStyle.Question Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.OkCancel Or MsgBoxStyle.DefaultButton2)
+            dr = MsgBox("Is the old hardware version 1 (before 19/06/2017)?", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel Or MsgBoxStyle.DefaultButton2)
             If dr = System.Windows.Forms.DialogResult.Yes Then
                 FlashSize = 8
                 EEpromsize = 4
