@@ -348,9 +348,7 @@ Public Class CP4profilo
         ' can actually report failure.
         If risultato Then risultato = CP4.WriteMenuTextMemory(memBuffer, memBuffer.Length)
         If risultato Then
-            If risultato Then
-                risultato = CP4.SetupOptions(_strCfg)
-            End If
+            risultato = CP4.SetupOptions(_strCfg)
 
             If risultato Then
                 ' Only the first InputCount slots are sent; if the loop stops early, slots after
@@ -374,9 +372,6 @@ Public Class CP4profilo
 
             If risultato Then
                 risultato = CP4.WriteConfigurazione
-                If risultato = False Then
-                    risultato = risultato
-                End If
             End If
         End If
 
@@ -760,10 +755,6 @@ Public Class CP4profilo
             End If
             If _uscita(I).funzione = OutputType.OUT_BOOSTER Then
                 VociOpzionali.StartValue = True
-            End If
-        Next I
-        For I = 0 To TotOutput - 1
-            If ContatoriPresenti Then
             End If
         Next I
         ' When no input is IN_STARTSTOP and no output is GREENSTOP, STOP or GOPRESS, IN_START and
@@ -1273,7 +1264,6 @@ Public Class CP4profilo
                             TotInput As Byte,
                             TotOutput As Byte,
                             IDversione As Integer) As Boolean
-        Dim Esito As Boolean = True
         Dim TestoASM As String
         Dim Valore As String
         ' Like the upload, this can rewrite IN_START/IN_RUN inputs, and the input table below
@@ -1487,6 +1477,6 @@ Public Class CP4profilo
             sw.Close()
         End Try
 
-        Return Esito
+        Return True
     End Function
 End Class
