@@ -35,7 +35,6 @@ Public Class CCheckPoint4updater
     ''' only in UpdateFirmware, so progress keeps rising across the passes.
     ''' </summary>
     Dim ByteTrasferiti As Integer
-    Dim Esegui As Boolean
 
     Public Function ApriComunicazione(Porta As String) As Boolean
         Try
@@ -119,7 +118,6 @@ Public Class CCheckPoint4updater
         ' &H00, and the fourth byte is never sent.
         Dim B() As Byte = BitConverter.GetBytes(Indirizzo)
         Dim Risposta(0) As Byte
-        Dim SendOk As Boolean = True
         If Not InviaByte(B(0), False) Then Return False
         If Not InviaByte(B(1), False) Then Return False
         If Not InviaByte(B(2), False) Then Return False
@@ -469,37 +467,31 @@ Public Class CCheckPoint4updater
                 If Aperto Then
                     If (Versione And &H80S) Then
                         'qua trasmetto il file
-                        Aperto = True
-                        Esegui = True
                         ByteTrasferiti = 0
+                        Try
+                            ' Discards one pending byte, then re-queries the version and ignores
+                            ' the result; the Versione read earlier still selects the sizes and
+                            ' header.
+                            For J As Byte = 0 To Risposta.Length - 1
+                                Risposta(J) = MSComm1.ReadByte
+                            Next
+                        Catch ex As Exception
+                        End Try
+                        GetVersione()
+                        ' A failure in this first pass skips the ERRFALLITO event below; only
+                        ' EndTransfer(False) reports it.
+                        Aperto = ScriviFirmware(Versione, NomeFile, False)
                         If Aperto Then
                             Try
-                                ' Discards one pending byte, then re-queries the version and ignores
-                                ' the result; the Versione read earlier still selects the sizes and
-                                ' header.
                                 For J As Byte = 0 To Risposta.Length - 1
                                     Risposta(J) = MSComm1.ReadByte
                                 Next
                             Catch ex As Exception
                             End Try
                             GetVersione()
-                            ' A failure in this first pass skips the ERRFALLITO event below; only
-                            ' EndTransfer(False) reports it.
-                            Aperto = ScriviFirmware(Versione, NomeFile, False)
-                        End If
-                        If Aperto Then
-                            If Aperto Then
-                                Try
-                                    For J As Byte = 0 To Risposta.Length - 1
-                                        Risposta(J) = MSComm1.ReadByte
-                                    Next
-                                Catch ex As Exception
-                                End Try
-                                GetVersione()
-                                ' The second pass writes the 2048 bank last, after every higher bank
-                                ' has been written.
-                                Aperto = ScriviFirmware(Versione, NomeFile, True)
-                            End If
+                            ' The second pass writes the 2048 bank last, after every higher bank
+                            ' has been written.
+                            Aperto = ScriviFirmware(Versione, NomeFile, True)
 
                             ' Byte &HC must be answered with 1 for the update to count as successful.
                             If Aperto Then Aperto = InviaByte(&HCS)
