@@ -4,7 +4,7 @@ Imports CheckPoint4setup.CP4profilo
 ''' <summary>
 ''' Holds one press-controller profile: the function and index given to each of eight inputs and
 ''' eight outputs, plus the display language. CreaMenu derives the three display menus from that
-''' state, and CreaTesto fills the text table for the chosen language. ComplilaBuffer packs both
+''' state, and CreaTesto fills the text table for the chosen language. CompilaBuffer packs both
 ''' into memBuffer, which Invia uploads before sending the input and output settings. CreaFileAsm
 ''' writes the same tables as assembler source. Salva and Carica move the state to and from a
 ''' profile file. CreaMenu can rewrite input functions, so the state after an upload or export can
@@ -316,7 +316,7 @@ Public Class CP4profilo
     ''' </summary>
     Private Testo(System.Enum.GetNames(GetType(textName)).Length - 1) As DatiTesto
     ''' <summary>
-    ''' Image built by ComplilaBuffer: a four-byte header of two offset words, then the menu table,
+    ''' Image built by CompilaBuffer: a four-byte header of two offset words, then the menu table,
     ''' then the text table.
     ''' </summary>
     Dim memBuffer() As Byte = New Byte() {}
@@ -343,8 +343,8 @@ Public Class CP4profilo
 
         ' The device's input and output counts limit which slots shape the menus. Estensioni is
         ' passed as the version id, which picks the diagnostic text in CreaMenu.
-        risultato = ComplilaBuffer(CP4.InputCount, CP4.OutputCount, CP4.Estensioni)
-        ' ComplilaBuffer returns True whenever it completes, so this upload is the first step that
+        risultato = CompilaBuffer(CP4.InputCount, CP4.OutputCount, CP4.Estensioni)
+        ' CompilaBuffer returns True whenever it completes, so this upload is the first step that
         ' can actually report failure.
         If risultato Then risultato = CP4.WriteMenuTextMemory(memBuffer, memBuffer.Length)
         If risultato Then
@@ -523,7 +523,7 @@ Public Class CP4profilo
     ''' text bytes behind them. The header uses the same pCfgText/pCfgMenu layout that CreaFileAsm
     ''' writes.
     ''' </summary>
-    Private Function ComplilaBuffer(TotInput As Byte,
+    Private Function CompilaBuffer(TotInput As Byte,
                      TotOutput As Byte,
                      IDversione As Integer) As Boolean
 
@@ -534,7 +534,7 @@ Public Class CP4profilo
         Dim TexBytes As Integer
         Dim getI As Integer
         Dim TestoSize As Integer = 4
-        Dim ChkTest() As Byte
+        Dim Offset() As Byte
 
         TotMenuBytes = RiempiBufferMenu(buffMenu, TotInput, TotOutput, IDversione)
         TexBytes = RiempiBufferTesto(buffText)
@@ -545,15 +545,15 @@ Public Class CP4profilo
         Dim datPTR As Integer = 0
         ' First word: distance from byte 0 to the first text byte. With 100 menu bytes it holds
         ' 104, because texts start after the 4-byte header and the menus.
-        ChkTest = BitConverter.GetBytes(TotMenuBytes - datPTR + TestoSize)
-        memBuffer(datPTR + 0) = ChkTest(0)
-        memBuffer(datPTR + 1) = ChkTest(1)
+        Offset = BitConverter.GetBytes(TotMenuBytes - datPTR + TestoSize)
+        memBuffer(datPTR + 0) = Offset(0)
+        memBuffer(datPTR + 1) = Offset(1)
         datPTR += 2
         ' Second word, at byte 2: distance from itself to the menu table at byte 4, so with datPTR
         ' at 2 it always holds 2.
-        ChkTest = BitConverter.GetBytes(TestoSize - datPTR)
-        memBuffer(datPTR + 0) = ChkTest(0)
-        memBuffer(datPTR + 1) = ChkTest(1)
+        Offset = BitConverter.GetBytes(TestoSize - datPTR)
+        memBuffer(datPTR + 0) = Offset(0)
+        memBuffer(datPTR + 1) = Offset(1)
         datPTR += 2
 
         ' Only TotMenuBytes and TexBytes bytes are copied; the spare capacity of the work buffers
@@ -579,7 +579,7 @@ Public Class CP4profilo
                                       TotInput As Byte,
                                       TotOutput As Byte,
                                       IDversione As Integer) As Integer
-        Dim ChkTest() As Byte
+        Dim Offset() As Byte
         Dim getI As Integer
         Dim nm As Integer
         Dim nv As Integer
@@ -598,9 +598,9 @@ Public Class CP4profilo
         For p = 0 To Menu.GetLength(0) - 1
             ' Each offset is relative to its own word. With 9 main rows, word 0 holds 6, main
             ' takes bytes 6..43, and word 2 holds 44-2=42 for Configurazione.
-            ChkTest = BitConverter.GetBytes(nv - nm)
-            Buffer(nm + 0) = ChkTest(0)
-            Buffer(nm + 1) = ChkTest(1)
+            Offset = BitConverter.GetBytes(nv - nm)
+            Buffer(nm + 0) = Offset(0)
+            Buffer(nm + 1) = Offset(1)
 
             ' The Integer is narrowed to a byte here, so a menu must have at most 255 rows.
             Buffer(nv) = Menu(p).nVoci
@@ -639,7 +639,7 @@ Public Class CP4profilo
     ''' Returns the length used.
     ''' </summary>
     Private Function RiempiBufferTesto(ByRef Buffer() As Byte) As Integer
-        Dim ChkTest() As Byte
+        Dim Offset() As Byte
         Dim getI As Integer
         Dim nm As Integer
         Dim nv As Integer
@@ -655,9 +655,9 @@ Public Class CP4profilo
         ' Text data begins right after the offset table; with 80 entries that is byte 160.
         nv = nm + Testo.GetLength(0) * 2
         For p = 0 To Testo.GetLength(0) - 1
-            ChkTest = BitConverter.GetBytes(nv - nm)
-            Buffer(nm + 0) = ChkTest(0)
-            Buffer(nm + 1) = ChkTest(1)
+            Offset = BitConverter.GetBytes(nv - nm)
+            Buffer(nm + 0) = Offset(0)
+            Buffer(nm + 1) = Offset(1)
             ' A text longer than 255 characters cannot be encoded in this length byte.
             Buffer(nv) = Len(Testo(p).Txt)
             nv += 1
@@ -1287,7 +1287,7 @@ Public Class CP4profilo
             sw.WriteLine("addressMenu")
             sw.WriteLine("" & vbTab & "DB" & vbTab & "0xA5,0x55,0xAA,0x00")
             sw.WriteLine("")
-            ' Same two header words that ComplilaBuffer writes, here left to the assembler as label
+            ' Same two header words that CompilaBuffer writes, here left to the assembler as label
             ' differences.
             sw.WriteLine("pCfgText" & vbTab & "DW" & vbTab & "(tblTEXTS - pCfgText)")
             sw.WriteLine("pCfgMenu" & vbTab & "DW" & vbTab & "(tblMENUS - pCfgMenu)")
